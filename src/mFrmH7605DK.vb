@@ -68,7 +68,7 @@ Partial Public Class mFrmH7605DK
     ''' is needed.
     ''' </summary>
     Private mstr画面定義_File As String = "\INI\H7605DK_品番売上明細.xml"
-    Private mstrXml画面定義_File As String
+    Friend Shared mstrXml画面定義_File As String
     ''' <summary>
     ''' Used for both reading and writing the screen definition.
     ''' </summary>
@@ -294,9 +294,8 @@ Partial Public Class mFrmH7605DK
         gobjBumon.mintKaisya = gintIni会社
         gobjBumon.Fnc部門区分２_Get(gdtbBumonC)
 
-        ' Starts at 105, so a first focus event with code 105 counts as a repeat and does not load
-        ' the season list.
-        mintBakGot_e = 105
+        ' Starts at 0, so the first focus on any selection button loads its list.
+        mintBakGot_e = 0
     End Sub
 
     ''' <summary>
@@ -2223,7 +2222,8 @@ Partial Public Class mFrmH7605DK
 
             strMsg = ""
 
-            ' The column header starts with 店舗 and 店舗名称 from set C, followed by set A.
+            ' The column header starts with 店舗 and 店舗名称 from set C, followed by set B when
+            ' radio group 3 selects 部門 (type 2), else set A.
             With gudt帳票ヘッダー項目Data(3)
 
 
@@ -2232,14 +2232,13 @@ Partial Public Class mFrmH7605DK
 
             End With
 
-            With gudt帳票ヘッダー項目Data(1)
+            With gudt帳票ヘッダー項目Data(If(gintRbn3_Type = 2, 2, 1))
 
 
                 strMsg = strMsg & .mstrHeaderNm1 & ","
                 ' mstrHeaderNm1 is written twice because SUB1 takes two columns, code and name.
-                ' With the default set A the header has 19 columns, matching the 19 values a data
-                ' line writes when the name column is present. Keep the two in step. Set A is used
-                ' whatever radio group 3 selects.
+                ' With set A or B the header has 19 columns, matching the 19 values a data line
+                ' writes when the name column is present. Keep the two in step.
                 strMsg = strMsg & .mstrHeaderNm1 & ","
                 strMsg = strMsg & .mstrHeaderNm2 & ","
                 strMsg = strMsg & .mstrHeaderNm3 & ","
@@ -2282,12 +2281,9 @@ Partial Public Class mFrmH7605DK
     '''''' 備考          : 
     '''''-----------------------------------------------------------------------------
     Private Function fncCSV_Write_Item() As Boolean
-        Dim wkSuInK As Decimal
         Dim intI As Integer
-        Dim Row As DataRow
         Dim RowMain As DataRow
         Dim strMsg As String = ""
-        Dim WorkKey(3) As Object
         ' Returns False only when a line write fails. An empty gdtbMain returns True and writes no
         ' data lines.
         fncCSV_Write_Item = True
@@ -2296,77 +2292,7 @@ Partial Public Class mFrmH7605DK
             For intI = 0 To .Rows.Count - 1
                 RowMain = .Rows(intI)
 
-                WorkKey(0) = CInt(RowMain.Item("TENPO"))
-                WorkKey(1) = CStr(RowMain.Item("HINBAN"))
-                WorkKey(2) = CStr(RowMain.Item("COLOR"))
-                WorkKey(3) = CStr(RowMain.Item("SSIZE"))
-                ' Looks up the first date and stock for this line by the four-part gdtbHINBAN key.
-                Row = gdtbHINBAN.Rows.Find(WorkKey)
-                ' When no such row exists, a detached NewRow is used only for reading. Its ESDATE
-                ' and ZAIKO come from the column defaults, so the CSV shows 0 for both.
-                If Row Is Nothing Then
-                    Row = gdtbHINBAN.NewRow()
-                End If
-
-                strMsg = ""
-                strMsg = strMsg & Format(CInt(RowMain.Item("TENPO")), "0") & ","
-
-                ' 99998 and 99999 are the summary lines built from the 指定店計 and 全店計 check boxes,
-                ' not real store codes.
-                Select Case CInt(RowMain.Item("TENPO"))
-
-
-                    Case 99998
-                        strMsg = strMsg & "指定店合計" & ","
-                    Case 99999
-                        strMsg = strMsg & "店舗合計" & ","
-                    Case Else
-                        strMsg = strMsg & gFnc店舗名称取得(CInt(RowMain.Item("TENPO"))) & ","
-                End Select
-
-
-                strMsg = strMsg & CInt(RowMain.Item("SUB1")) & ","
-                ' A name column is written only for type 1 or 2. With any other value the line has
-                ' one column fewer than the header, and later values shift left.
-                Select Case gintRbn3_Type
-
-                    Case 1
-                        strMsg = strMsg & gFncメーカー名称取得(CInt(RowMain.Item("SUB1"))) & ","
-
-                    Case 2
-                        strMsg = strMsg & gFnc部門名称取得(CInt(RowMain.Item("SUB1"))) & ","
-
-                End Select
-                strMsg = strMsg & CInt(RowMain.Item("ITAK")) & ","
-                strMsg = strMsg & CStr(RowMain.Item("HINBAN")) & ","
-                strMsg = strMsg & CStr(RowMain.Item("COLOR")) & ","
-                strMsg = strMsg & CStr(RowMain.Item("SSIZE")) & ","
-                strMsg = strMsg & CInt(RowMain.Item("SUB2")) & ","
-                strMsg = strMsg & Format(CInt(Row.Item("ESDATE")), "0") & ","
-                strMsg = strMsg & Format(CInt(RowMain.Item("SDATE")), "0") & ","
-                strMsg = strMsg & CInt(RowMain.Item("KISETU")) & ","
-                strMsg = strMsg & Format(CDec(RowMain.Item("URKEI")), "0") & ","
-                strMsg = strMsg & Format(CDec(RowMain.Item("UKIN")), "0") & ","
-                strMsg = strMsg & Format(CDec(RowMain.Item("DKIN")), "0") & ","
-                strMsg = strMsg & Format(CDec(RowMain.Item("KOSU")), "0") & ","
-                strMsg = strMsg & Format(CDec(Row.Item("ZAIKO")), "0") & ","
-                ' 掛率 is DKIN over UKIN as a percentage, left blank when either is zero. Example:
-                ' DKIN 4500 and UKIN 10000 give 45.00.
-                If CDec(RowMain.Item("DKIN")) = 0 Or CDec(RowMain.Item("UKIN")) = 0 Then
-                    strMsg = strMsg & ","
-                Else
-                    strMsg = strMsg & Format(CDec(RowMain.Item("DKIN")) / CDec(RowMain.Item("UKIN")) * 100, "0.00") & ","
-                End If
-                ' 粗利率 is URKEI minus DKEI, over URKEI, as a percentage. It is blank when the
-                ' margin or URKEI is zero. Example: URKEI 12000 and DKEI 9000 give 3000 / 12000 =
-                ' 25.00. A loss gives a negative figure.
-                wkSuInK = CDec(RowMain.Item("URKEI")) - CDec(RowMain.Item("DKEI"))
-                If wkSuInK = 0 Or CDec(RowMain.Item("URKEI")) = 0 Then
-                    strMsg = strMsg & ","
-                Else
-                    strMsg = strMsg & Format(wkSuInK / CDec(RowMain.Item("URKEI")) * 100, "0.00") & ","
-                End If
-
+                strMsg = fncCSV_Line作成(RowMain)
 
                 ' A failed write shows message 20 and ends the loop, so no later lines are
                 ' attempted.
@@ -2384,6 +2310,90 @@ Partial Public Class mFrmH7605DK
                 End If
             Next
         End With
+    End Function
+
+    ''' <summary>
+    ''' One CSV line of a gdtbMain row, with the first date and stock from gdtbHINBAN. The report
+    ''' prints the same values.
+    ''' </summary>
+    Friend Shared Function fncCSV_Line作成(ByVal RowMain As DataRow) As String
+        Dim wkSuInK As Decimal
+        Dim Row As DataRow
+        Dim strMsg As String
+        Dim WorkKey(3) As Object
+
+        WorkKey(0) = CInt(RowMain.Item("TENPO"))
+        WorkKey(1) = CStr(RowMain.Item("HINBAN"))
+        WorkKey(2) = CStr(RowMain.Item("COLOR"))
+        WorkKey(3) = CStr(RowMain.Item("SSIZE"))
+        ' Looks up the first date and stock for this line by the four-part gdtbHINBAN key.
+        Row = gdtbHINBAN.Rows.Find(WorkKey)
+        ' When no such row exists, a detached NewRow is used only for reading. Its ESDATE
+        ' and ZAIKO come from the column defaults, so the CSV shows 0 for both.
+        If Row Is Nothing Then
+            Row = gdtbHINBAN.NewRow()
+        End If
+
+        strMsg = ""
+        strMsg = strMsg & Format(CInt(RowMain.Item("TENPO")), "0") & ","
+
+        ' 99998 and 99999 are the summary lines built from the 指定店計 and 全店計 check boxes,
+        ' not real store codes.
+        Select Case CInt(RowMain.Item("TENPO"))
+
+
+            Case 99998
+                strMsg = strMsg & "指定店合計" & ","
+            Case 99999
+                strMsg = strMsg & "店舗合計" & ","
+            Case Else
+                strMsg = strMsg & gFnc店舗名称取得(CInt(RowMain.Item("TENPO"))) & ","
+        End Select
+
+
+        strMsg = strMsg & CInt(RowMain.Item("SUB1")) & ","
+        ' A name column is written only for type 1 or 2. With any other value the line has
+        ' one column fewer than the header, and later values shift left.
+        Select Case gintRbn3_Type
+
+            Case 1
+                strMsg = strMsg & gFncメーカー名称取得(CInt(RowMain.Item("SUB1"))) & ","
+
+            Case 2
+                strMsg = strMsg & gFnc部門名称取得(CInt(RowMain.Item("SUB1"))) & ","
+
+        End Select
+        strMsg = strMsg & CInt(RowMain.Item("ITAK")) & ","
+        strMsg = strMsg & CStr(RowMain.Item("HINBAN")) & ","
+        strMsg = strMsg & CStr(RowMain.Item("COLOR")) & ","
+        strMsg = strMsg & CStr(RowMain.Item("SSIZE")) & ","
+        strMsg = strMsg & CInt(RowMain.Item("SUB2")) & ","
+        strMsg = strMsg & Format(CInt(Row.Item("ESDATE")), "0") & ","
+        strMsg = strMsg & Format(CInt(RowMain.Item("SDATE")), "0") & ","
+        strMsg = strMsg & CInt(RowMain.Item("KISETU")) & ","
+        strMsg = strMsg & Format(CDec(RowMain.Item("URKEI")), "0") & ","
+        strMsg = strMsg & Format(CDec(RowMain.Item("UKIN")), "0") & ","
+        strMsg = strMsg & Format(CDec(RowMain.Item("DKIN")), "0") & ","
+        strMsg = strMsg & Format(CDec(RowMain.Item("KOSU")), "0") & ","
+        strMsg = strMsg & Format(CDec(Row.Item("ZAIKO")), "0") & ","
+        ' 掛率 is DKIN over UKIN as a percentage, left blank when either is zero. Example:
+        ' DKIN 4500 and UKIN 10000 give 45.00.
+        If CDec(RowMain.Item("DKIN")) = 0 Or CDec(RowMain.Item("UKIN")) = 0 Then
+            strMsg = strMsg & ","
+        Else
+            strMsg = strMsg & Format(CDec(RowMain.Item("DKIN")) / CDec(RowMain.Item("UKIN")) * 100, "0.00") & ","
+        End If
+        ' 粗利率 is URKEI minus DKEI, over URKEI, as a percentage. It is blank when the
+        ' margin or URKEI is zero. Example: URKEI 12000 and DKEI 9000 give 3000 / 12000 =
+        ' 25.00. A loss gives a negative figure.
+        wkSuInK = CDec(RowMain.Item("URKEI")) - CDec(RowMain.Item("DKEI"))
+        If wkSuInK = 0 Or CDec(RowMain.Item("URKEI")) = 0 Then
+            strMsg = strMsg & ","
+        Else
+            strMsg = strMsg & Format(wkSuInK / CDec(RowMain.Item("URKEI")) * 100, "0.00") & ","
+        End If
+
+        Return strMsg
     End Function
 
     ''' <summary>
@@ -2995,11 +3005,12 @@ Partial Public Class mFrmH7605DK
     ''' <summary>
     ''' Runs the whole data build. It reads the options and dates, widens the 部門 ranges, fetches
     ''' first dates, stock and detail rows, sorts, and then counts. Each step runs only if the one
-    ''' before returned True. Cancelling a fetch dialog stops the chain and leaves mdecRec_Cnt
-    ''' unchanged.
+    ''' before returned True. Cancelling a fetch dialog stops the chain with mdecRec_Cnt at 0, so
+    ''' nothing is output.
     ''' </summary>
     Private Function Fncプリント実行処理() As Boolean
         Fncプリント実行処理 = True
+        mdecRec_Cnt = 0
 
         Dim strOrder As String
 
