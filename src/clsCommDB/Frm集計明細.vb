@@ -132,8 +132,17 @@ Namespace Global.clsCommDB
         ''' </summary>
         Protected MustOverride Sub psbOut(ByVal dtb As DataTable)
 
-        Protected Overrides Sub OnShown(ByVal e As EventArgs)
-            MyBase.OnShown(e)
+        ''' <summary>
+        ''' Each time the window shows, the query runs once it has painted.
+        ''' </summary>
+        Protected Overrides Sub OnVisibleChanged(ByVal e As EventArgs)
+            MyBase.OnVisibleChanged(e)
+            If Me.Visible Then
+                Me.BeginInvoke(New MethodInvoker(AddressOf sub集計))
+            End If
+        End Sub
+
+        Private Sub sub集計()
             Me.Refresh()
             Try
                 mcmd = New NpgsqlCommand("", gcnnMate)
