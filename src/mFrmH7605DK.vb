@@ -447,6 +447,8 @@ Partial Public Class mFrmH7605DK
 
             ' Blocks until the print-range form closes. Closing the host then runs FormClosed.
             .ShowDialog()
+            ' Mono ignores Close on a disabled form.
+            Me.Enabled = True
             Me.Close()
         End With
 
