@@ -237,6 +237,7 @@ Namespace Global.Frmプリント範囲
                     ctl(n).Location = New Point(intX(n), intY(n) - 6)
                     ctl(n).AutoSize = True
                     ctl(n).Visible = blnFlag(n)
+                    gbx.Controls.Add(ctl(n))
                     If TypeOf ctl(n) Is CheckBox Then
                         CType(ctl(n), CheckBox).Checked = blnChk(n)
                         AddHandler CType(ctl(n), CheckBox).CheckedChanged, Sub() sub群_Chg(intGroup, intNo)
@@ -246,7 +247,6 @@ Namespace Global.Frmプリント範囲
                         End If
                         AddHandler CType(ctl(n), RadioButton).CheckedChanged, Sub(s, ev) If CType(s, RadioButton).Checked Then sub群_Chg(intGroup, intNo)
                     End If
-                    gbx.Controls.Add(ctl(n))
                 Next
             End With
             Me.Controls.Add(gbx)
