@@ -294,8 +294,9 @@ Partial Public Class mFrmH7605DK
         gobjBumon.mintKaisya = gintIni会社
         gobjBumon.Fnc部門区分２_Get(gdtbBumonC)
 
-        ' Starts at 0, so the first focus on any selection button loads its list.
-        mintBakGot_e = 0
+        ' Starts at 105, so a first focus event with code 105 counts as a repeat and does not load
+        ' the season list.
+        mintBakGot_e = 105
     End Sub
 
     ''' <summary>

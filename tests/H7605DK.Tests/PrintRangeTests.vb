@@ -39,7 +39,7 @@ Public Class PrintRangeTests
     End Sub
 
     <Fact>
-    Public Sub Selection_lists_load_on_first_focus_all_ticked_and_an_unticked_store_drops_its_lines()
+    Public Sub Selection_lists_load_on_focus_all_ticked_and_an_unticked_store_drops_its_lines()
         Dim strLine() As String = Nothing
         subNew()
         subRun(Sub()
