@@ -38,7 +38,7 @@ Public Class mFrmRptPrint
         Select Case gintPrintType
             Case 1
                 Me.Document = mdoc
-                Me.WindowState = FormWindowState.Maximized
+                Me.Size = New Size(1000, 750)
                 Return MyBase.ShowDialog()
             Case 2
                 If Len(Trim(gstrPrinterNm)) > 0 Then
@@ -166,6 +166,10 @@ Public Class mFrmRptPrint
 
     Private Sub mdoc_BeginPrint(ByVal sender As Object, ByVal e As PrintEventArgs) Handles mdoc.BeginPrint
         mint頁 = 0
+    End Sub
+
+    Private Sub mdoc_QueryPageSettings(ByVal sender As Object, ByVal e As QueryPageSettingsEventArgs) Handles mdoc.QueryPageSettings
+        e.PageSettings.Landscape = True
     End Sub
 
     Private Sub mdoc_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs) Handles mdoc.PrintPage
