@@ -274,6 +274,8 @@ Partial Public Class mFrmH7605DK
         mstrCommand = Command()
 
         Call subXml_画面定義_Read()
+        ' An unreadable definition has closed the form.
+        If Me.IsDisposed Then Exit Sub
 
         ' Loads the system record of the configured company. Its 期首 and 締日 feed gobj日付管理 on every
         ' print.
@@ -305,6 +307,8 @@ Partial Public Class mFrmH7605DK
     ''' dialog returns.
     ''' </summary>
     Private Sub FrmH7605DK_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        ' Mono raises Shown even after Load closed the form.
+        If Me.IsDisposed Then Exit Sub
 
         With gFrmプリント範囲
 
@@ -537,6 +541,7 @@ Partial Public Class mFrmH7605DK
                     End If
                 End With
                 objStreamReader.Close()
+                Me.Enabled = True
                 Me.Close()
             End Try
         Else

@@ -28,12 +28,12 @@ Public Class StartTests
     Public Sub Unreadable_definition_shows_message_90_and_closes()
         subNew()
         File.WriteAllText(gstr画面定義, "<broken", Shift_JIS)
-        Dim frm As New mFrmH7605DK
-        subRun(Sub()
-               End Sub, frm)
+        Dim blnShown As Boolean = False
+        subRun(Sub() blnShown = True)
         Assert.Contains(pfcMsg(90), glstMsg)
         Assert.Null(gudt項目Data(0).mstrMemo1)
-        Assert.False(frm.Visible)
+        Assert.False(blnShown)
+        Assert.Null(gobjCommDB)
     End Sub
 
 End Class
