@@ -1442,7 +1442,7 @@ Partial Public Class mFrmH7605DK
         Rem 処理Ｆワード:F1,F2,F3...
 
         Dim result As Integer
-        ' One report form is created per key press and released after it has been shown once.
+        ' One report form is created per key press and disposed after it has been shown once.
         Dim objRptPrint As New mFrmRptPrint()
 
         Dim objFrmSet As FrmH7605DK_設定
@@ -1459,7 +1459,7 @@ Partial Public Class mFrmH7605DK
 
                     objFrmSet = New FrmH7605DK_設定
                     objFrmSet.ShowDialog()
-                    objFrmSet = Nothing
+                    objFrmSet.Dispose()
 
                     .CntFP.cntsubFP_Disp(1)
 
@@ -1486,7 +1486,7 @@ Partial Public Class mFrmH7605DK
                         If mdecRec_Cnt > 0 Then
                             gintPrintType = 1
                             objRptPrint.ShowDialog()
-                            objRptPrint = Nothing
+                            objRptPrint.Dispose()
                         End If
                     End If
 
@@ -1498,7 +1498,7 @@ Partial Public Class mFrmH7605DK
                         If mdecRec_Cnt > 0 Then
                             gintPrintType = 2
                             objRptPrint.ShowDialog()
-                            objRptPrint = Nothing
+                            objRptPrint.Dispose()
                         End If
                     End If
 
@@ -1522,7 +1522,7 @@ Partial Public Class mFrmH7605DK
                             If result = 0 Then
                                 gintPrintType = 3
                                 objRptPrint.ShowDialog()
-                                objRptPrint = Nothing
+                                objRptPrint.Dispose()
                             End If
                         Else
                             With gobjCommDB
