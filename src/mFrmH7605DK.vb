@@ -2071,7 +2071,6 @@ Partial Public Class mFrmH7605DK
     ''' FormClosed stores it in the settings.
     ''' </summary>
     Private Sub subＣＳＶ書出処理()
-        Dim strCSVFileName As String
         Dim intCSVStatus As Integer
 
         With gobjCommDB
@@ -2103,7 +2102,6 @@ Partial Public Class mFrmH7605DK
 
         gobjCommDB.pfcCSV_Write_Main()
 
-        strCSVFileName = gobjCommDB.mstrCSV_Write_File_Name
         intCSVStatus = gobjCommDB.mintCSV_Write_Status
 
         '-----------------------------------------------------------------------------
@@ -2193,10 +2191,8 @@ Partial Public Class mFrmH7605DK
     '-----------------------------------------------------------------------------
     Private Function fncCSV_Write_Title() As Boolean
         Dim strMsg As String
-        Dim strNnc As String
 
         '-----------------------------------------------------------------------------
-        strNnc = ""
         strMsg = ""
         '===================================================================
 
@@ -3525,7 +3521,6 @@ Partial Public Class mFrmH7605DK
     ''' </summary>
     Private Function subPDFFile_Out() As Integer
 
-        Dim strCSVFileName As String
         Dim intCSVStatus As Integer
 
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"  'ＰＤＦ書出し
@@ -3538,7 +3533,6 @@ Partial Public Class mFrmH7605DK
 
         gobjCommDB.pfcCSV_Write_Main()
 
-        strCSVFileName = gobjCommDB.mstrCSV_Write_File_Name
         intCSVStatus = gobjCommDB.mintCSV_Write_Status
 
         '-----------------------------------------------------------------------------
