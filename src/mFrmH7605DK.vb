@@ -2321,7 +2321,7 @@ Partial Public Class mFrmH7605DK
     ''' prints the same values.
     ''' </summary>
     Friend Shared Function fncCSV_Line作成(ByVal RowMain As DataRow) As String
-        Dim wkSuInK As Decimal
+        Dim dec粗利額 As Decimal
         Dim Row As DataRow
         Dim strMsg As String
         Dim WorkKey(3) As Object
@@ -2390,11 +2390,11 @@ Partial Public Class mFrmH7605DK
         ' 粗利率 is URKEI minus DKEI, over URKEI, as a percentage. It is blank when the
         ' margin or URKEI is zero. Example: URKEI 12000 and DKEI 9000 give 3000 / 12000 =
         ' 25.00. A loss gives a negative figure.
-        wkSuInK = CDec(RowMain.Item("URKEI")) - CDec(RowMain.Item("DKEI"))
-        If wkSuInK = 0 Or CDec(RowMain.Item("URKEI")) = 0 Then
+        dec粗利額 = CDec(RowMain.Item("URKEI")) - CDec(RowMain.Item("DKEI"))
+        If dec粗利額 = 0 Or CDec(RowMain.Item("URKEI")) = 0 Then
             strMsg = strMsg & ","
         Else
-            strMsg = strMsg & Format(wkSuInK / CDec(RowMain.Item("URKEI")) * 100, "0.00") & ","
+            strMsg = strMsg & Format(dec粗利額 / CDec(RowMain.Item("URKEI")) * 100, "0.00") & ","
         End If
 
         Return strMsg
@@ -2692,13 +2692,13 @@ Partial Public Class mFrmH7605DK
         Dim strHINBAN As String
         Dim strSsize As String
         Dim strColor As String
-        Dim dcmK As Decimal
+        Dim decZAIKO As Decimal
         intTenpo = dROW("GTENPO")
         ' The stock query supplies colour and size as GCOLORNM and GSIZENM. They have to equal the
         ' COLOR and SSIZE values written by the other passes, or the CSV lookup finds no row for
         ' that line.
         strHINBAN = dROW("GHINBAN")
-        dcmK = dROW("TOT1_KOSU")
+        decZAIKO = dROW("TOT1_KOSU")
         strColor = dROW("GCOLORNM")
         strSsize = dROW("GSIZENM")
 
@@ -2719,13 +2719,13 @@ Partial Public Class mFrmH7605DK
                     row("COLOR") = strColor
                     row("SSIZE") = strSsize
                     ' A row first created here keeps ESDATE at its default 0.
-                    row("ZAIKO") = dcmK
+                    row("ZAIKO") = decZAIKO
 
                     gdtbHINBAN.Rows.Add(row)
 
                 Else
 
-                    row("ZAIKO") = CDec(row.Item("ZAIKO")) + dcmK
+                    row("ZAIKO") = CDec(row.Item("ZAIKO")) + decZAIKO
 
 
                 End If
@@ -2747,13 +2747,13 @@ Partial Public Class mFrmH7605DK
                     row("HINBAN") = strHINBAN
                     row("COLOR") = strColor
                     row("SSIZE") = strSsize
-                    row("ZAIKO") = dcmK
+                    row("ZAIKO") = decZAIKO
 
                     gdtbHINBAN.Rows.Add(row)
 
                 Else
 
-                    row("ZAIKO") = CDec(row.Item("ZAIKO")) + dcmK
+                    row("ZAIKO") = CDec(row.Item("ZAIKO")) + decZAIKO
 
                 End If
             End If
@@ -2775,13 +2775,13 @@ Partial Public Class mFrmH7605DK
                 row("HINBAN") = strHINBAN
                 row("COLOR") = strColor
                 row("SSIZE") = strSsize
-                row("ZAIKO") = dcmK
+                row("ZAIKO") = decZAIKO
 
                 gdtbHINBAN.Rows.Add(row)
 
             Else
 
-                row("ZAIKO") = CDec(row.Item("ZAIKO")) + dcmK
+                row("ZAIKO") = CDec(row.Item("ZAIKO")) + decZAIKO
 
             End If
         End If
