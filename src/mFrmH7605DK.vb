@@ -1518,7 +1518,7 @@ Partial Public Class mFrmH7605DK
 
                             ' The PDF name is asked for first. Only status 0 leads to the report
                             ' run with type 3. A cancel or any other status stops here.
-                            result = subPDFFile_Out()
+                            result = fncPDFFile_Out()
                             If result = 0 Then
                                 gintPrintType = 3
                                 objRptPrint.ShowDialog()
@@ -3519,7 +3519,7 @@ Partial Public Class mFrmH7605DK
     ''' is always the PDF path from the settings. Returns the dialog status, and the caller goes on
     ''' to the report only on 0.
     ''' </summary>
-    Private Function subPDFFile_Out() As Integer
+    Private Function fncPDFFile_Out() As Integer
 
         Dim intCSVStatus As Integer
 
