@@ -65,12 +65,12 @@ Namespace Global.Frmプリント範囲
         Public cbo仕入先from As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 120}
         Public cbo仕入先To As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 120}
 
-        Public chk1_1, chk1_2, chk1_3, chk1_4, chk1_5, chk1_6, chk1_7, chk1_8 As CheckBox
-        Public chk2_1, chk2_2, chk2_3, chk2_4, chk2_5, chk2_6, chk2_7, chk2_8 As CheckBox
-        Public chk3_1, chk3_2, chk3_3, chk3_4, chk3_5, chk3_6, chk3_7, chk3_8 As CheckBox
-        Public rbn1_1, rbn1_2, rbn1_3, rbn1_4, rbn1_5, rbn1_6, rbn1_7, rbn1_8 As RadioButton
-        Public rbn2_1, rbn2_2, rbn2_3, rbn2_4, rbn2_5, rbn2_6, rbn2_7, rbn2_8 As RadioButton
-        Public rbn3_1, rbn3_2, rbn3_3, rbn3_4, rbn3_5, rbn3_6, rbn3_7, rbn3_8 As RadioButton
+        Public chk1_1, chk1_2, chk1_3, chk1_4, chk1_5, chk1_6, chk1_7, chk1_8 As New CheckBox
+        Public chk2_1, chk2_2, chk2_3, chk2_4, chk2_5, chk2_6, chk2_7, chk2_8 As New CheckBox
+        Public chk3_1, chk3_2, chk3_3, chk3_4, chk3_5, chk3_6, chk3_7, chk3_8 As New CheckBox
+        Public rbn1_1, rbn1_2, rbn1_3, rbn1_4, rbn1_5, rbn1_6, rbn1_7, rbn1_8 As New RadioButton
+        Public rbn2_1, rbn2_2, rbn2_3, rbn2_4, rbn2_5, rbn2_6, rbn2_7, rbn2_8 As New RadioButton
+        Public rbn3_1, rbn3_2, rbn3_3, rbn3_4, rbn3_5, rbn3_6, rbn3_7, rbn3_8 As New RadioButton
 
         ' Entry boxes by item index. Items the host does not read get boxes of their own.
         Private mtxtFrom(28) As TextBox
@@ -90,18 +90,6 @@ Namespace Global.Frmプリント範囲
             mtxtFrom(7) = txt仕入先From : mtxtTo(7) = txt仕入先To
             mtxtFrom(8) = txtメーカーFrom : mtxtTo(8) = txtメーカーTo
             mtxtFrom(19) = txt季節From : mtxtTo(19) = txt季節To
-            chk1_1 = New CheckBox : chk1_2 = New CheckBox : chk1_3 = New CheckBox : chk1_4 = New CheckBox
-            chk1_5 = New CheckBox : chk1_6 = New CheckBox : chk1_7 = New CheckBox : chk1_8 = New CheckBox
-            chk2_1 = New CheckBox : chk2_2 = New CheckBox : chk2_3 = New CheckBox : chk2_4 = New CheckBox
-            chk2_5 = New CheckBox : chk2_6 = New CheckBox : chk2_7 = New CheckBox : chk2_8 = New CheckBox
-            chk3_1 = New CheckBox : chk3_2 = New CheckBox : chk3_3 = New CheckBox : chk3_4 = New CheckBox
-            chk3_5 = New CheckBox : chk3_6 = New CheckBox : chk3_7 = New CheckBox : chk3_8 = New CheckBox
-            rbn1_1 = New RadioButton : rbn1_2 = New RadioButton : rbn1_3 = New RadioButton : rbn1_4 = New RadioButton
-            rbn1_5 = New RadioButton : rbn1_6 = New RadioButton : rbn1_7 = New RadioButton : rbn1_8 = New RadioButton
-            rbn2_1 = New RadioButton : rbn2_2 = New RadioButton : rbn2_3 = New RadioButton : rbn2_4 = New RadioButton
-            rbn2_5 = New RadioButton : rbn2_6 = New RadioButton : rbn2_7 = New RadioButton : rbn2_8 = New RadioButton
-            rbn3_1 = New RadioButton : rbn3_2 = New RadioButton : rbn3_3 = New RadioButton : rbn3_4 = New RadioButton
-            rbn3_5 = New RadioButton : rbn3_6 = New RadioButton : rbn3_7 = New RadioButton : rbn3_8 = New RadioButton
         End Sub
 
         ''' <summary>
